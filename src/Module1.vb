@@ -22,12 +22,12 @@ Module Module1
     '/*24C系列卡*/
     Public Declare Function IC_Erase Lib "DCIC32.DLL" (ByVal icdev As Integer, ByVal offset As Short, ByVal l As Short) As Short
     ''' <summary>
-    ''' A ByRef String in a Declare is marshalled as a writable ANSI buffer of the string's current
+    ''' A ByVal String in a Declare is marshalled as a writable ANSI buffer of the string's current
     ''' length, and the native text is copied back into it. Size the string before the call, for
     ''' example with Space, to hold everything the call returns.
     ''' </summary>
     Public Declare Function IC_Read Lib "DCIC32.DLL" (ByVal icdev As Integer, ByVal offset As Short, ByVal l As Short, ByRef Databuffer As String) As Short
-    Public Declare Function IC_Read_Hex Lib "DCIC32.DLL" (ByVal icdev As Integer, ByVal offset As Short, ByVal l As Short, ByRef Databuffer As String) As Short
+    Public Declare Function IC_Read_Hex Lib "DCIC32.DLL" (ByVal icdev As Integer, ByVal offset As Short, ByVal l As Short, ByVal Databuffer As String) As Short
     ''' <summary>
     ''' fdata is ByRef so the native side can fill it. Pass a variable, since a value passed from an
     ''' expression is only a temporary copy.
@@ -60,8 +60,8 @@ Module Module1
     Public Declare Function IC_ReadCount_SLE4428 Lib "DCIC32.DLL" (ByVal icdev As Integer) As Short
     Public Declare Function IC_CheckPass_SLE4428 Lib "DCIC32.DLL" (ByVal icdev As Integer, ByRef Password As String) As Short
     Public Declare Function IC_ChangePass_SLE4428 Lib "DCIC32.DLL" (ByVal icdev As Integer, ByRef Password As String) As Short
-    Public Declare Function IC_CheckPass_4428hex Lib "DCIC32.DLL" (ByVal icdev As Integer, ByRef Password As String) As Short
-    Public Declare Function IC_ChangePass_4428hex Lib "DCIC32.DLL" (ByVal icdev As Integer, ByRef Password As String) As Short
+    Public Declare Function IC_CheckPass_4428hex Lib "DCIC32.DLL" (ByVal icdev As Integer, ByVal Password As String) As Short
+    Public Declare Function IC_ChangePass_4428hex Lib "DCIC32.DLL" (ByVal icdev As Integer, ByVal Password As String) As Short
     '/*4442,4418卡函数*/
     Public Declare Function IC_Write24 Lib "DCIC32.DLL" (ByVal icdev As Integer, ByVal offset As Short, ByVal length As Short, ByRef Databuffer As String) As Short
     Public Declare Function IC_Write24_Hex Lib "DCIC32.DLL" (ByVal icdev As Integer, ByVal offset As Short, ByVal length As Short, ByRef Databuffer As String) As Short
