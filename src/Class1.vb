@@ -59,8 +59,12 @@ Public Class CLASS1
                 Return False
             End If
             ' The whole check runs again from the start, so the rewritten password is verified
-            ' after IC_Down.
-            Return VeltaVex_Valid(icdev)
+            ' after IC_Down; that check clears icDev_ChgPwd, so it is set again once it passes.
+            If VeltaVex_Valid(icdev) = False Then
+                Return False
+            End If
+            icDev_ChgPwd = True
+            Return True
         End If
         System.Windows.Forms.Application.DoEvents()
         Return True
