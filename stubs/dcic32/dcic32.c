@@ -15,6 +15,11 @@ static int handle;   /* the open handle; 0 while no port is open */
 static int checked;  /* a password check passed, until IC_Down */
 static unsigned char card[CARD_SIZE];
 
+static int is_open(int icdev)
+{
+    return handle > 0 && icdev == handle;
+}
+
 static int load_card(void)
 {
     const char *path = getenv("DCIC32_CARD");
@@ -65,14 +70,14 @@ int IC_InitComm(short port)
 
 short IC_Status(int icdev)
 {
-    if (handle <= 0 || icdev != handle)
+    if (!is_open(icdev))
         return -1;
     return load_card() ? 0 : 1;
 }
 
 short IC_InitType(int icdev, short type)
 {
-    if (handle <= 0 || icdev != handle || type != 4)
+    if (!is_open(icdev) || type != 4)
         return -1;
     return 0;
 }
@@ -113,7 +118,7 @@ short IC_ChangePass_4428hex(int icdev, char *password)
 
 short IC_Down(int icdev)
 {
-    if (handle <= 0 || icdev != handle)
+    if (!is_open(icdev))
         return -1;
     checked = 0;
     return 0;
