@@ -2,10 +2,12 @@
    It holds only the calls that CLASS1 makes, and works on a card image: a file of 1024 bytes,
    the SLE4428's memory, named by the environment variable DCIC32_CARD (no file: no card).
    Byte 1021 is the password error counter (one set bit per try left), bytes 1022-1023 the password.
+   A read-only image is a card whose memory cannot be written.
    Built with gcc to a shared object named DCIC32.DLL, which Mono loads for the Declares. */
 #include <stdio.h>
 #include <stdlib.h>
 #include <string.h>
+#include <sys/stat.h>
 
 #define CARD_SIZE 1024
 #define COUNTER 1021
@@ -32,13 +34,17 @@ static int load_card(void)
     return n == CARD_SIZE;
 }
 
-static void save_card(void)
+/* 1 if the image was written, 0 if it is read-only or cannot be written. */
+static int save_card(void)
 {
-    FILE *f = fopen(getenv("DCIC32_CARD"), "r+b");
-    if (f) {
-        fwrite(card, 1, CARD_SIZE, f);
-        fclose(f);
-    }
+    const char *path = getenv("DCIC32_CARD");
+    struct stat st;
+    FILE *f;
+    int ok;
+    if (stat(path, &st) != 0 || !(st.st_mode & S_IWUSR) || !(f = fopen(path, "r+b")))
+        return 0;
+    ok = fwrite(card, 1, CARD_SIZE, f) == CARD_SIZE;
+    return fclose(f) == 0 && ok;
 }
 
 static int tries_left(void)
@@ -112,8 +118,7 @@ short IC_ChangePass_4428hex(int icdev, char *password)
         return -1;
     card[PASSWORD] = value >> 8;
     card[PASSWORD + 1] = value & 0xFF;
-    save_card();
-    return 0;
+    return save_card() ? 0 : -1;
 }
 
 short IC_Down(int icdev)
