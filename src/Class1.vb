@@ -52,6 +52,10 @@ Public Class CLASS1
             System.Windows.Forms.Application.DoEvents()
             cardid = "ED72"
             res = IC_ChangePass_4428hex(icdev, cardid)
+            If res < 0 Then
+                MsgBox("IC_ChangePass_4428hex Error!")
+                Return False
+            End If
             System.Windows.Forms.Application.DoEvents()
             res = IC_Down(icdev)
             If res < 0 Then

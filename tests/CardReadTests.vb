@@ -62,6 +62,14 @@ Public Class CardReadTests
     End Sub
 
     <Fact>
+    Public Sub FactoryPasswordCardThatCannotBeRewrittenIsRefused()
+        InsertCard("SN00046", {&HFF, &HFF})
+        File.SetAttributes(card, FileAttributes.ReadOnly)
+        Assert.False(Read(""))
+        Assert.Equal(1, boxes)
+    End Sub
+
+    <Fact>
     Public Sub NoCardIsRefused()
         Assert.False(Read(""))
         Assert.Equal(1, boxes)
