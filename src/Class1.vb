@@ -11,7 +11,6 @@ Public Class CLASS1
     End Function
    
     Private Shared Function VeltaVex_Valid(ByVal icdev As Integer) As Boolean
-        Dim cardid As String
         Dim res As Short
 
         res = IC_Status(icdev)
@@ -35,23 +34,20 @@ Public Class CLASS1
             Return False
         End If
         System.Windows.Forms.Application.DoEvents()
-        cardid = "ED72"
-        res = IC_CheckPass_4428hex(icdev, cardid)
+        res = IC_CheckPass_4428hex(icdev, "ED72")
         If res >= 0 Then
             ' Records whether this check had to fall back to the second password and rewrite it.
             icDev_ChgPwd = False
         Else
             icDev_ChgPwd = True
             System.Windows.Forms.Application.DoEvents()
-            cardid = "FFFF"
-            res = IC_CheckPass_4428hex(icdev, cardid)
+            res = IC_CheckPass_4428hex(icdev, "FFFF")
             If res < 0 Then
                 MsgBox("密码错误，该卡已坏！", vbInformation, "星河应用")
                 Return False
             End If
             System.Windows.Forms.Application.DoEvents()
-            cardid = "ED72"
-            res = IC_ChangePass_4428hex(icdev, cardid)
+            res = IC_ChangePass_4428hex(icdev, "ED72")
             If res < 0 Then
                 MsgBox("IC_ChangePass_4428hex Error!")
                 Return False
