@@ -110,13 +110,11 @@ Public Class CLASS1
 
     End Function
     Private Shared Function BytesToString(ByVal byteSrc() As Byte) As String
-        Dim sResult As String = ""
         Dim stream As New MemoryStream(byteSrc)
         ' Encoding.Default decodes with the machine's ANSI code page, so the text depends on
         ' system locale.
         Dim sr As New StreamReader(stream, Encoding.Default)
-        sResult = sr.ReadToEnd()
-        Return sResult
+        Return sr.ReadToEnd()
     End Function
     Private Shared Function GetByteToString(ByVal bytesrc() As Byte, ByVal start As Integer, ByVal len As Integer) As String
         Dim by(len - 1) As Byte
